@@ -1,5 +1,4 @@
 Imports netDumbster.smtp
-Imports RestartMT4
 
 ' Form1 as the options window: shown, filled and clicked as a user would. Each message box that
 ' it opens is closed by a timer, which records the box's caption.

@@ -1,5 +1,4 @@
 Imports netDumbster.smtp
-Imports RestartMT4
 
 ' The restart command as MT4 runs it: the built exe in a process of its own, with the stand-ins
 ' in stubs/ for Windows and the terminal, and netDumbster as the mail server in settings.xml.

@@ -4,9 +4,9 @@ Module Settings
     Public ReadOnly SettingsFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\MT4Restart"
     Public ReadOnly SettingsFile As String = SettingsFolder & "\settings.xml"
 
-    Public Sub WriteSettings(ByVal E As RestartMT4.clsEmailSettings)
+    Public Sub WriteSettings(ByVal E As clsEmailSettings)
         IO.Directory.CreateDirectory(SettingsFolder)
-        Using F As New RestartMT4.Form1
+        Using F As New Form1
             IO.File.WriteAllText(SettingsFile, "<preferences>" & F.GetEmailSettingsXml(E) & "</preferences>")
         End Using
     End Sub
