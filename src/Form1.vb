@@ -155,6 +155,7 @@ Public Class Form1
         ' 120 * 1000 = 120000 ms. Only 0 means the process exited. A timeout or a failed wait both
         ' end as StillOpen and nothing is started.
         vResult = WaitForSingleObject(vProcessHandle, 120 * 1000)
+        CloseHandle(vProcessHandle)
 
         If vResult = 0 Then
 
