@@ -88,7 +88,7 @@ Public Class Form1
                 Case RestartResults.StillOpen
                     sMessageTitle = "CRITICAL: MT4 instance a/c " & iMT4Account & " MAY NOT BE RUNNING"
                     sMessageText = "THE MT4 INSTANCE FOR A/C " & iMT4Account & " MAY NOT BE RUNNING."
-                    sMessageText &= vbCrLf & vbCrLf & "The instance was terminated at " & Now() & " but the subsequent restart failed."
+                    sMessageText &= vbCrLf & vbCrLf & "The instance was asked to close but had not exited at " & Now() & ", so no restart was attempted."
                     bAttemptEmail = True
             End Select
 
