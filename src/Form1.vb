@@ -403,6 +403,8 @@ Public Class Form1
             c.EnableSsl = Settings.UseSSL
 
             c.Send(m)
+            c.Dispose()
+            m.Dispose()
             c = Nothing
 
             bSuccess = True
