@@ -49,7 +49,7 @@ Public Class Form1
 
             ' go through the process of restoring MT4
 
-            Dim iPid As Integer = Val(aArgs(1)) ' window handle of MT4 terminal
+            Dim iWindowHandle As Integer = Val(aArgs(1)) ' window handle of MT4 terminal
             Dim iMT4Account As Integer = Val(aArgs(2)) ' mt4 account (for logging only)
             Dim vPreRestartDelay As Integer = Val(aArgs(3)) ' seconds to wait before restart
             Dim sMT4Path As String = aArgs(4)  ' path to terminal.exe
@@ -62,7 +62,7 @@ Public Class Form1
             End If
 
             ' Restart the specified MT4 instance
-            Dim vResult As RestartResults = RestartMT4(iPid, sMT4Path, sMT4Options)
+            Dim vResult As RestartResults = RestartMT4(iWindowHandle, sMT4Path, sMT4Options)
 
             ' These defaults survive only if vResult matches no case below, since all four results
             ' are handled.
