@@ -53,10 +53,9 @@ Public Class clsMisc
         ' Placeholder initialization vector; set the deployment's own value.
         Dim IV() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
         Dim byKey() As Byte = {}
-        Dim inputByteArray(strText.Length) As Byte
+        Dim inputByteArray() As Byte
         Dim cs As CryptoStream
         Dim des As DESCryptoServiceProvider
-        Dim textEncoding As Encoding
         Dim ms As IO.MemoryStream
 
 
@@ -70,9 +69,7 @@ Public Class clsMisc
             cs.Write(inputByteArray, 0, inputByteArray.Length)
             cs.FlushFinalBlock()
 
-            textEncoding = Encoding.UTF8
-
-            Return textEncoding.GetString(ms.ToArray)
+            Return Encoding.UTF8.GetString(ms.ToArray)
 
         Catch e As Exception
             Return ""
